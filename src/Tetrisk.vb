@@ -88,6 +88,11 @@ Public Class Tetrisk
 
     End Sub
 
+    ' The arrow keys would otherwise move the focus away and never reach Button1.KeyDown.
+    Private Sub Button1_PreviewKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Button1.PreviewKeyDown
+        e.IsInputKey = True
+    End Sub
+
     Private Sub GestionClavier(ByVal e As System.Windows.Forms.KeyEventArgs)
         If (jeuDemarre) Then
             Select Case e.KeyCode
