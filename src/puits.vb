@@ -414,6 +414,7 @@ Public Class puits
         score = autrePuits.score
         nombreLignes = autrePuits.nombreLignes
         tempsIntervalle = autrePuits.tempsIntervalle
+        GameOver = autrePuits.GameOver
     End Sub
     Public Function choisitJeu() As Integer
         'Evalue chaque position et rotation et installe la piece sur une des meilleures

@@ -25,4 +25,27 @@ Module Acces
         p.initPuits(New Form())
         Return p
     End Function
+
+    Function Grille(ByVal p As puits) As Byte(,)
+        Return CType(Champ(p, "Tableau"), Byte(,))
+    End Function
+
+    ' Fills the cells of a row of the well, but for the columns named.
+    Sub Remplit(ByVal p As puits, ByVal ligne As Integer, ByVal ParamArray sauf() As Integer)
+        For i = 1 To 12
+            If Array.IndexOf(sauf, i) < 0 Then Grille(p)(i, ligne) = 1
+        Next
+    End Sub
+
+    ' Gives the falling piece the shape numero, unturned, at column x and row y.
+    Function PoseForme(ByVal p As puits, ByVal numero As Short, ByVal x As Short, ByVal y As Short) As piece
+        Dim m = CType(Champ(p, "maPiece"), piece)
+        m.videPiece()
+        Fixe(m, "numero", numero)
+        Fixe(m, "rotation", CByte(0))
+        m.formesTetris()
+        m.bouge(x, y)
+        CType(Champ(p, "maPieceTest"), piece).copiePiece(m)
+        Return m
+    End Function
 End Module
