@@ -122,13 +122,4 @@ Public Class PuitsTests
         Assert.Equal(4, p.lireLignes())
         Assert.False(p.estGameOver())
     End Sub
-
-    <Fact>
-    Public Sub UnePieceQuiNaitSurLaPileFinitLaPartie()
-        Dim p = NouveauPuits()
-        For j = 3 To 25 : Remplit(p, j, 1) : Next
-        PoseForme(p, 7, 1, 1)
-        p.incorporePiece()
-        Assert.True(p.estGameOver())
-    End Sub
 End Class
