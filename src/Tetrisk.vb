@@ -109,9 +109,10 @@ Public Class Tetrisk
                     monPuits.afficher()
                 Case Windows.Forms.Keys.Down, Windows.Forms.Keys.NumPad2
                     monPuits.bougepiece(0, 1)
-                    ' Restarting the timer keeps a tick from following a manual drop right away.
+                    ' Restarting the timer keeps a tick from following a manual drop right away. A
+                    ' paused game stays paused.
                     Timer1.Stop()
-                    Timer1.Start()
+                    If Not jeuEnPause Then Timer1.Start()
                     monPuits.afficher()
                 Case Windows.Forms.Keys.Left, Windows.Forms.Keys.NumPad4
                     monPuits.bougepiece(-1, 0)

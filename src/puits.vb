@@ -15,7 +15,7 @@ Public Class puits
     Private maform As System.Windows.Forms.Form
     Public GameOver As Boolean
 
-    Const racine As String = "C:\Documents and Settings\Welsarel\Mes documents\Visual Studio Projects\Tetrisk\bin\"
+    Const racine As String = ""
     Const sonRotation As String = "rotation.wav"
     Const sonLigne As String = "ligne.wav"
     Const sonContact As String = "touch.wav"
@@ -100,7 +100,7 @@ Public Class puits
         PieceSuivante.bouge(largeur / 2 - 1, 0)
         maPieceTest.copiePiece(maPiece)
 
-        ' Images load from the current working directory while sounds use racine.
+        ' Images load from the current working directory, and so do sounds, as racine is empty.
         newImage = Image.FromFile("brique" & maPiece.lireNumero() & ".gif")
 
         Dim m As Byte
@@ -195,6 +195,7 @@ Public Class puits
                 g.DrawImage(TableauImages(0), (largeur + 2) * 20 + i * 20, j * 20, 20, 20)
             Next
         Next
+        g.Dispose()
     End Sub
 
     Public Sub afficher()
@@ -228,6 +229,7 @@ Public Class puits
                 If (PieceSuivante.lireXY(index1, index2) = 1) Then g.DrawImage(TableauImages(PieceSuivante.lireNumero()), (largeur + 2) * 20 + index1 * 20, index2 * 20, 20, 20)
             Next
         Next
+        g.Dispose()
 
     End Sub
     Public Function bougepiece(ByVal mvx As Short, ByVal mvy As Short) As Boolean
@@ -324,30 +326,34 @@ Public Class puits
         Dim i, j As Byte
         Dim tableausauvegarde(largeur + 1, hauteur + 1) As Byte
         Dim pnbLignes As Integer
+        Dim pniveau As Byte
+        Dim ptempsIntervalle As Integer
         Dim newpiece As piece
         Dim evaluation As Integer
 
         For i = 1 To largeur
-            For j = 1 To hauteur
+            For j = 0 To hauteur
                 tableausauvegarde(i, j) = Tableau(i, j)
             Next
         Next
 
         pnbLignes = nombreLignes
+        pniveau = niveau
+        ptempsIntervalle = tempsIntervalle
         newpiece = New piece
         newpiece.copiePiece(maPiece)
         'deplace la piece à gauche
         While (Me.bougepiece(-1, 0) = True)
 
         End While
-        ' The whole shift is one bougepiece call, so only the destination is tested. If that spot
-        ' collides, the piece stays at the left wall.
-        Me.bougepiece(piecex, 0)
-
         'remet la piece droite comme le joueur joue
         While (maPiece.lireRotation() <> 0)
             Me.pivoterPiece()
         End While
+        ' The piece turns back against the left wall, where no wall blocks a turn, and only then
+        ' shifts. The whole shift is one bougepiece call, so only the destination is tested. If
+        ' that spot collides, the piece stays at the left wall.
+        Me.bougepiece(piecex, 0)
 
         i = 0
         While (i < piecerotation)
@@ -383,12 +389,14 @@ Public Class puits
         ' Puts back the cells saved above, so the simulated lock and line clears leave the grid as
         ' it was.
         For i = 1 To largeur
-            For j = 1 To hauteur
+            For j = 0 To hauteur
                 Tableau(i, j) = tableausauvegarde(i, j)
             Next
         Next
 
         nombreLignes = pnbLignes
+        niveau = pniveau
+        tempsIntervalle = ptempsIntervalle
         'remet la piece à sa place
         maPiece.copiePiece(newpiece)
         maPieceTest.copiePiece(maPiece)
@@ -497,6 +505,8 @@ Public Class puits
         ' This only positions and rotates the piece; dropping and locking it is left to the
         ' caller.
         Me.InstallePiece(x, y)
+        fnt.Dispose()
+        ourBrush.Dispose()
 
         Return meilleurscore
     End Function
@@ -505,11 +515,11 @@ Public Class puits
         While (bougepiece(-1, 0) = True)
 
         End While
-        bougepiece(i, 0)
         'remet la piece droite comme le joueur joue
         While (maPiece.lireRotation() <> 0)
             pivoterPiece()
         End While
+        bougepiece(i, 0)
 
         i = 0
         While (i < k)
@@ -576,7 +586,12 @@ Public Class puits
             Next
             leTexte = leTexte & vbNewLine
         Next
+        For Each image As Image In sauvegarde.TableauImages
+            If image IsNot Nothing Then image.Dispose()
+        Next
+        sauvegarde.newImage.Dispose()
 
+        reponse = meilleurscore
         Return reponse
     End Function
     Public Function compteTrous() As Integer
@@ -619,7 +634,7 @@ Public Class puits
     Public Function compteBouchons() As Integer
 
         Dim bouchons As Int32 = 0
-        Dim index1 As Byte, index2 As Byte, index3 As Byte
+        Dim index1 As Byte, index2 As Byte, index3 As Short
         Dim zeroauDessus As Boolean
         Dim Portee As Byte
 
@@ -634,7 +649,7 @@ Public Class puits
                     ' Walks up over the filled cells right above the hole. A hole under another
                     ' empty cell adds nothing, so each gap counts its covering blocks once. Rows 8
                     ' to 10 filled over an empty row 11 give 3.
-                    While (Tableau(index1, index3) <> 0)
+                    While (index3 >= 0 AndAlso Tableau(index1, index3) <> 0)
                         index3 = index3 - 1
                         bouchons = bouchons + 1
                     End While

@@ -95,17 +95,26 @@ Public Class PuitsTests
         Assert.Equal(0, p.compteCols())
         For j = 21 To 25 : t(11, j) = 1 : Next ' un puits de 5 contre le mur de droite
         Assert.Equal(3, p.compteCols())
+        ' Deux blocs tout en haut, sur le vide, comptent ; la hauteur moyenne passe à 4 et la
+        ' portée s'arrête à la ligne 20, au-dessus du trou de la colonne 8.
+        t(6, 0) = 1 : t(6, 1) = 1
+        Assert.Equal(1 + 2, p.compteBouchons())
     End Sub
 
     <Fact>
     Public Sub EvalueMouvementRendLePuitsCommeIlEtait()
         Dim p = NouveauPuits()
+        Fixe(p, "nombreLignes", 5)
         For j = 22 To 25 : Remplit(p, j, 12) : Next
+        For j = 1 To 21 : Grille(p)(7, j) = 1 : Next
         Dim avant = CType(Grille(p).Clone(), Byte(,))
-        Dim m = PoseForme(p, 6, 6, 1)
+        Dim m = PoseForme(p, 6, 6, 0)
         Assert.True(p.evalueMouvement(11, 0) > p.evalueMouvement(0, 1))
+        p.evalueMouvement(3, 1) ' couché sur la ligne 0, contre la colonne 7
         Assert.Equal(avant, Grille(p))
-        Assert.Equal(0, p.lireLignes())
+        Assert.Equal(5, p.lireLignes())
+        Assert.Equal(1, p.lireNiveau())
+        Assert.Equal(1000, p.lireTempsIntervalle())
         Assert.Equal(6, m.lireX())
         Assert.Equal(0, m.lireRotation())
     End Sub

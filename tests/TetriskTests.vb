@@ -195,6 +195,7 @@ Public Class TetriskTests
     Public Sub EchapArreteEtRelanceLeMinuteur()
         Demarre()
         Touche(Keys.Escape)
+        Touche(Keys.Down)
         Assert.False(Minuteur.Enabled)
         Touche(Keys.Escape)
         Assert.True(Minuteur.Enabled)
@@ -205,8 +206,12 @@ Public Class TetriskTests
         Demarre()
         For j = 22 To 25 : Remplit(Puits, j, 12) : Next
         PoseForme(Puits, 6, 6, 1)
+        Touche(Keys.Home)
+        Touche(Keys.Home) ' debout, il ne peut tourner contre le mur de droite
         Touche(Keys.P)
-        Tic()
+        Dim choix As New Threading.Thread(AddressOf Tic) With {.IsBackground = True}
+        choix.Start()
+        Assert.True(choix.Join(30000))
         Assert.Equal(12, Chute.lireX())
         Assert.Equal(0, Chute.lireRotation())
         Touche(Keys.Space)
@@ -235,8 +240,8 @@ Public Class TetriskTests
     <Fact>
     Public Sub LaPileEnHautFinitLaPartie()
         Demarre()
-        For j = 2 To 25 : Remplit(Puits, j, 1) : Next
-        PoseForme(Puits, 7, 1, 1)
+        For j = 1 To 25 : Remplit(Puits, j, 1) : Next
+        PoseForme(Puits, 7, 5, 0)
         Dim message As Form = Nothing
         Using fermeture As New Timer() With {.Interval = 100}
             AddHandler fermeture.Tick, Sub()
