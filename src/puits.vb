@@ -34,16 +34,17 @@ Public Class puits
         Return tempsIntervalle
     End Function
     Public Function reduitTempsIntervalle() As Integer
-        ' The division is floating point and the Integer assignment rounds: 1000 gives 700, then
-        ' 490, then 343.
-        tempsIntervalle = tempsIntervalle * 7 / 10
+        ' The product and the division are floating point, so a long interval doesn't overflow,
+        ' and the Integer assignment rounds: 1000 gives 700, then 490, then 343.
+        tempsIntervalle = tempsIntervalle * 7.0 / 10
 
         If tempsIntervalle < 1 Then tempsIntervalle = 1
 
         Return tempsIntervalle
     End Function
     Public Function augmenteTempsIntervalle() As Integer
-        tempsIntervalle = tempsIntervalle * 10 / 7
+        ' Worked out in Double and held at Integer.MaxValue, so that pressing on never overflows.
+        tempsIntervalle = Math.Min(tempsIntervalle * 10.0 / 7, Integer.MaxValue)
 
         ' From 1, 10 / 7 rounds back to 1, so small values jump to 10 to let the interval grow
         ' again.

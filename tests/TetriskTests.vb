@@ -189,6 +189,12 @@ Public Class TetriskTests
         Tic()
         Assert.Equal(1000, Minuteur.Interval)
         Assert.Equal("0 lignes - niveau2 - Temps = 1000", Etat)
+        For k = 1 To 45 : Touche(Keys.Subtract) : Next
+        Tic()
+        Assert.Equal(Integer.MaxValue, Minuteur.Interval)
+        Touche(Keys.Add)
+        Tic()
+        Assert.Equal(1503238553, Minuteur.Interval)
     End Sub
 
     <Fact>
