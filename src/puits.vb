@@ -59,8 +59,8 @@ Public Class puits
         Dim i As Byte
         Dim j As Byte
 
-        largeur = 12
-        hauteur = 25
+        largeur = largeurPlateau
+        hauteur = hauteurPlateau
         niveau = 1
         tempsIntervalle = 1000
         score = 0
