@@ -542,7 +542,6 @@ Public Class puits
         sauvegarde.initPuits(maform)
         sauvegarde.copiePuits(Me)
         Dim evaluation As Integer
-        Dim reponse As Integer
 
         For i = 0 To largeur - 1
             For j = 0 To 3
@@ -592,8 +591,7 @@ Public Class puits
         Next
         sauvegarde.newImage.Dispose()
 
-        reponse = meilleurscore
-        Return reponse
+        Return meilleurscore
     End Function
     Public Function compteTrous() As Integer
         Dim Trous As Int32 = 0
