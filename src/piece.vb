@@ -124,7 +124,7 @@ Public Class piece
             tableau(3, 0) = 0
             tableau(3, 1) = 0
             tableau(3, 2) = 0
-            tableau(3, 4) = 0
+            tableau(3, 3) = 0
         End While
         While tableau(3, 0) + tableau(2, 0) + tableau(1, 0) + tableau(0, 0) = 0
             For i = 0 To 3
