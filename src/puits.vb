@@ -322,14 +322,14 @@ Public Class puits
         Return nbtrous * (-10) - 1 * ecartsMoy - 1 * hauteurMoy - 5 * Me.compteCols() - 3 * Me.compteBouchons
     End Function
     Public Function evalueMouvement(ByVal piecex As Byte, ByVal piecerotation As Byte) As Integer
-        Dim rotationentete As Byte
+        Dim hauteurChute As Byte
         Dim eval As Integer = evaluePosition()
         Dim i, j As Byte
         Dim tableausauvegarde(largeur + 1, hauteur + 1) As Byte
         Dim pnbLignes As Integer
         Dim pniveau As Byte
         Dim ptempsIntervalle As Integer
-        Dim newpiece As piece
+        Dim piecesauvegarde As piece
         Dim evaluation As Integer
 
         For i = 1 To largeur
@@ -341,8 +341,8 @@ Public Class puits
         pnbLignes = nombreLignes
         pniveau = niveau
         ptempsIntervalle = tempsIntervalle
-        newpiece = New piece
-        newpiece.copiePiece(maPiece)
+        piecesauvegarde = New piece
+        piecesauvegarde.copiePiece(maPiece)
         'deplace la piece à gauche
         While (Me.bougepiece(-1, 0) = True)
 
@@ -363,9 +363,9 @@ Public Class puits
         End While
 
         'place la piece au bon endroit
-        rotationentete = 0
+        hauteurChute = 0
         While (Me.bougepiece(0, 1) = True)
-            rotationentete = rotationentete + 1
+            hauteurChute = hauteurChute + 1
         End While
 
         Dim x As Short = maPiece.lireX()
@@ -384,7 +384,7 @@ Public Class puits
 
         ' Higher is better. Example: a position score going from -40 to -45, an 18-row drop and
         ' one cleared line give -5 + 18 + 10 = 23.
-        evaluation = evaluePosition() - eval + rotationentete + 10 * (nombreLignes - pnbLignes)
+        evaluation = evaluePosition() - eval + hauteurChute + 10 * (nombreLignes - pnbLignes)
 
 
         ' Puts back the cells saved above, so the simulated lock and line clears leave the grid as
@@ -399,7 +399,7 @@ Public Class puits
         niveau = pniveau
         tempsIntervalle = ptempsIntervalle
         'remet la piece à sa place
-        maPiece.copiePiece(newpiece)
+        maPiece.copiePiece(piecesauvegarde)
         maPieceTest.copiePiece(maPiece)
 
         Return evaluation
