@@ -1,4 +1,4 @@
-' One test a job of ../shared/JOBS.md, through the form as a player drives it.
+' One test for each thing a player does, through the form as a player drives it.
 Public Class TetriskTests
     Implements IDisposable
 
