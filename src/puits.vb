@@ -343,24 +343,7 @@ Public Class puits
         ptempsIntervalle = tempsIntervalle
         piecesauvegarde = New piece
         piecesauvegarde.copiePiece(maPiece)
-        'deplace la piece à gauche
-        While (Me.bougepiece(-1, 0) = True)
-
-        End While
-        'remet la piece droite comme le joueur joue
-        While (maPiece.lireRotation() <> 0)
-            Me.pivoterPiece()
-        End While
-        ' The piece turns back against the left wall, where no wall blocks a turn, and only then
-        ' shifts. The whole shift is one bougepiece call, so only the destination is tested. If
-        ' that spot collides, the piece stays at the left wall.
-        Me.bougepiece(piecex, 0)
-
-        i = 0
-        While (i < piecerotation)
-            i = i + 1
-            Me.pivoterPiece()
-        End While
+        Me.InstallePiece(piecex, piecerotation)
 
         'place la piece au bon endroit
         hauteurChute = 0
@@ -520,6 +503,9 @@ Public Class puits
         While (maPiece.lireRotation() <> 0)
             pivoterPiece()
         End While
+        ' The piece turns back against the left wall, where no wall blocks a turn, and only then
+        ' shifts. The whole shift is one bougepiece call, so only the destination is tested. If
+        ' that spot collides, the piece stays at the left wall.
         bougepiece(i, 0)
 
         i = 0
